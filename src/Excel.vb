@@ -179,9 +179,9 @@ Public Class Excel
 
             ' Determine if the path for the Excel file needs to be created.
             Dim path As String
-            ' For "C:\Data\out.xls" this gives "C:\Data". A name with no backslash gives -1,
-            ' Substring then throws, and HandleError reports it.
-            Dim y As Integer = txtExcel.Text.LastIndexOf("\")
+            ' For "/data/out.xls" this gives "/data" (on Windows, "C:\Data\out.xls" gives "C:\Data"). A
+            ' name with no separator gives -1, Substring then throws, and HandleError reports it.
+            Dim y As Integer = txtExcel.Text.LastIndexOf(IO.Path.DirectorySeparatorChar)
             path = txtExcel.Text.Substring(0, y)
             If Directory.Exists(path) = False Then
                 Directory.CreateDirectory(path)

@@ -31,6 +31,7 @@ Public Class TypesAndUnits
     ''' them.
     ''' </summary>
     Private Sub GetData(ByVal FileSpec As String)
+        _Ds = New DataSet
         GetIniSection(FileSpec, _Ds)
         grdCallType.DataSource = _Ds.Tables("CallType")
         grdUnit.DataSource = _Ds.Tables("UnitName")
@@ -96,9 +97,9 @@ Public Class TypesAndUnits
 
             Dim PosOfSlash As Integer
             Dim PathName As String
-            ' With no backslash the index is -1, so PathName is empty and the backup lands in the
-            ' current directory.
-            PosOfSlash = txtIniFile.Text.LastIndexOf("\")
+            ' With no directory separator the index is -1, so PathName is empty and the backup lands
+            ' in the current directory.
+            PosOfSlash = txtIniFile.Text.LastIndexOf(Path.DirectorySeparatorChar)
             PathName = txtIniFile.Text.Substring(0, PosOfSlash + 1)
             BackupFile = PathName & BackupFile
 

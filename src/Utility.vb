@@ -425,6 +425,7 @@ Public Class Utility
                     ' In this case, re-fill the data with no header row.
                     cnStr = Replace(cnStr, "HDR=Yes", "HDR=No")
                     da = New OleDbDataAdapter("SELECT * from [CallType$]", cnStr)
+                    ds = New DataSet
                     da.Fill(ds)
                 End If
                 ' The names are forced here whatever header row the sheet had.
@@ -498,7 +499,8 @@ Public Class Utility
                     ' Maybe there is no first ROW of column names.
                     ' In this case, re-fill the data with no header row.
                     cnStr = Replace(cnStr, "HDR=Yes", "HDR=No")
-                    da = New OleDbDataAdapter("SELECT * from [Units$]", cnStr)
+                    da = New OleDbDataAdapter("SELECT * from [UnitName$]", cnStr)
+                    ds = New DataSet
                     da.Fill(ds)
                 End If
                 ds.Tables(0).TableName = "UnitName"
@@ -551,7 +553,7 @@ Public Class Utility
     ''' <summary>
     ''' Reads only the lines from [IncidentCardConfiguration] up to [HostNameConfiguration] and
     ''' stops at the latter. IniData must not already hold CallType or UnitName tables, or the Add
-    ''' calls throw.
+    ''' calls throw, so each load hands it a fresh DataSet.
     ''' </summary>
     Public Shared Sub GetIniSection(FileSpec As String, ByRef IniData As DataSet)
         Try
