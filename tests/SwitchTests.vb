@@ -1,6 +1,7 @@
 Imports Microsoft.VisualBasic.ApplicationServices
 
 Public Class SwitchTests
+    ''' <summary>Runs the program's own MyApplication, as its Main does, with a folder argument.</summary>
     <Fact>
     Public Sub StartOpensTheMenuOnTheFolderGiven()
         Dim folder As String = NewDataFolder()
@@ -22,6 +23,7 @@ Public Class SwitchTests
         Assert.Equal(folder & " Simulator Database Manager", seen)
     End Sub
 
+    ''' <summary>No screen shows a message on opening, so each found its file in the data folder.</summary>
     <Fact>
     Public Sub EachButtonOpensItsScreen()
         Dim folder As String = NewDataFolder()
