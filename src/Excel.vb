@@ -23,8 +23,6 @@ Public Class Excel
             Dim accessDT As New DataTable
             Dim lastAliNo, nextAliNo, dups As Integer
             Dim newphoneNo As Long
-            Dim cn As OleDbConnection
-            Dim cmd As OleDbCommand
             Dim aliRows(), phoneRows() As DataRow
 
             lastAliNo = 0 : nextAliNo = 0 : dups = 0
@@ -67,15 +65,11 @@ Public Class Excel
 
             If rbtnReplace.Checked Then
                 ' We are going to replace the data from Excel into the Access table.  The first step is to delete everything in the Access data.
-                cn = New OleDbConnection(AccessCnString)
-                cn.Open()
-                ' The delete runs at once on its own connection and does not wait for the
-                ' UpdateAccess call below.
-                cmd = New OleDbCommand("DELETE * FROM ALItable", cn)
-                cmd.ExecuteNonQuery()
-                cn.Close() : cn.Dispose()
-                ' Clear the rows - shouldn't be needed
-                accessDT.Rows.Clear()
+                ' The rows are only marked, so UpdateAccess below deletes them together with adding
+                ' the new rows, and an error before or during it leaves the table as it was.
+                For Each row As DataRow In accessDT.Rows
+                    row.Delete()
+                Next
 
             Else
 

@@ -676,15 +676,16 @@ Public Class Utility
 
     ''' <summary>
     ''' Writes only the pending changes of ds.Tables(0) back to Access. ZipCode is neither inserted
-    ''' nor updated. secBreak tags the stage in the error text, for example "UpdateAccess C".
+    ''' nor updated. secBreak tags the stage in the error text, for example "UpdateAccess C". After
+    ''' an error is shown, nothing is written and the error goes on to the caller.
     ''' </summary>
     Public Shared Sub UpdateAccess(ByRef ds As DataSet)
         Dim secBreak As String = "A"
+        Dim cm As OleDbCommand = Nothing
         Try
 
             Dim dtChanges As DataTable
             Dim alteredRows As Integer
-            Dim cm As OleDbCommand
             Dim dr As DataRow
 
             ' Look for any changes in the data.
@@ -699,6 +700,9 @@ Public Class Utility
 
             ' Open command object's connection 
             cm.Connection.Open()
+            ' All the changes are written in one transaction. Without the Commit below, closing
+            ' the connection rolls them back, so an error part way leaves the table as it was.
+            cm.Transaction = cm.Connection.BeginTransaction
 
             secBreak = "B"
 
@@ -770,6 +774,7 @@ Public Class Utility
 
             secBreak = "D"
 
+            cm.Transaction.Commit()
             ' Close the connection and dispose of the command object.
             cm.Connection.Close()
             cm.Dispose()
@@ -781,6 +786,10 @@ Public Class Utility
                 MsgBox(ex.InnerException)
             End If
             MsgBox(ex.StackTrace)
+            ' The caller must not go on as if the changes were saved.
+            Throw
+        Finally
+            If cm IsNot Nothing AndAlso cm.Connection IsNot Nothing Then cm.Connection.Close()
         End Try
     End Sub
 

@@ -64,6 +64,19 @@ Namespace Global.System.Data.OleDb
         Public Sub Dispose() Implements IDisposable.Dispose
             Close()
         End Sub
+
+        Public Function BeginTransaction() As OleDbTransaction
+            Return New OleDbTransaction With {.Transaction = Database.BeginTransaction()}
+        End Function
+    End Class
+
+    ''' <summary>Closing the connection before Commit rolls the transaction back.</summary>
+    Friend Class OleDbTransaction
+        Friend Transaction As SqliteTransaction
+
+        Public Sub Commit()
+            Transaction.Commit()
+        End Sub
     End Class
 
     ''' <summary>
@@ -87,6 +100,7 @@ Namespace Global.System.Data.OleDb
         Public Property Connection As OleDbConnection
         Public Property CommandText As String
         Public Property CommandType As CommandType
+        Public Property Transaction As OleDbTransaction
         Public ReadOnly Property Parameters As New OleDbParameterCollection
 
         Public Sub New()
@@ -139,6 +153,7 @@ Namespace Global.System.Data.OleDb
         Friend Function SqliteCommandFor() As SqliteCommand
             Dim sql As String = Regex.Replace(CommandText, "^\s*DELETE\s+\*\s+FROM", "DELETE FROM", RegexOptions.IgnoreCase)
             Dim command As New SqliteCommand(sql, Connection.Database)
+            If Transaction IsNot Nothing Then command.Transaction = Transaction.Transaction
             For Each value As Object In Parameters
                 command.Parameters.Add(New SqliteParameter() With {.Value = value})
             Next

@@ -22,6 +22,22 @@ Public Class ExcelTests
     End Sub
 
     <Fact>
+    Public Sub ImportThatTheDatabaseRefusesLeavesTheTableAsItWas()
+        Dim screen As Form = ExcelScreen(Row(90, "5559000", "Cy"), Row(80, "5558000", "Di"))
+        Dim database As String = Utility.DefaultPath & "ali.mdb"
+        Dim before As List(Of String) = ReadDatabase(database)
+        ' A rule in the database, as an Access validation rule is, refuses the second row.
+        Using cn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & database)
+            cn.Open()
+            Call New Mono.Data.Sqlite.SqliteCommand("CREATE TRIGGER NoDi BEFORE INSERT ON ALItable WHEN NEW.Name = 'Di' BEGIN SELECT RAISE(ABORT, 'Di is refused'); END", cn).ExecuteNonQuery()
+        End Using
+        Dim texts As List(Of String) = Messages(Sub() Ctl(Of Button)(screen, "importButton").PerformClick())
+        Assert.EndsWith("in Exel.importButton_Click", texts.Last())
+        Assert.DoesNotContain("The data has been replaced.", texts)
+        Assert.Equal(before, ReadDatabase(database))
+    End Sub
+
+    <Fact>
     Public Sub ImportAddsOnlyNewPhonesNumberedOnFromTheHighest()
         Dim screen As Form = ExcelScreen(Row(1, "5550002", "Bob"), Row(2, "5553000", "Cy"), Row(3, "5554000", "Di"))
         Ctl(Of RadioButton)(screen, "rbtnAppend").Checked = True

@@ -35,6 +35,21 @@ Public Class PhonesTests
     End Sub
 
     <Fact>
+    Public Sub SaveThatCannotWriteKeepsTheEditorAndItsEdits()
+        Dim grid As DataGridView = PhonesScreen()
+        Dim database As String = Utility.DefaultPath & "ali.mdb"
+        Assert.Empty(Type(grid, 1, "Name", "Robert"))
+        File.Move(database, database & ".away")
+        Dim texts As List(Of String) = Messages(Sub() Ctl(Of Button)(grid.FindForm(), "saveButton").PerformClick())
+        Assert.EndsWith("in PhonessaveButton_Click", texts.Last())
+        Assert.NotNull(Application.OpenForms("Phones"))
+        File.Delete(database)
+        File.Move(database & ".away", database)
+        Click(grid.FindForm(), "saveButton")
+        Assert.Equal({Ann, "8|5550008|Robert|1 Main St|Town|01000|RES|40.5|-70.5"}, ReadDatabase(database))
+    End Sub
+
+    <Fact>
     Public Sub EditsLoseQuotesAndTildesRefuseDuplicatePhonesAndCancelWritesNothing()
         Dim grid As DataGridView = PhonesScreen()
         Assert.Empty(Type(grid, 0, "Name", "O'Ne~il""s"))
