@@ -631,8 +631,8 @@ Public Class Utility
                 End If
             End While
 
-            ' The last group is added only when it has a description.
-            If Not desc = "" Then Dt.Rows.Add(code, pri, desc)
+            ' The last group has no next Code key to store it, so it is stored here.
+            If Not lastCode = "" Then Dt.Rows.Add(code, pri, desc)
             ' Clean up. Close and dispose of the StreamReader.
             ' Add the tables to the data set.
             sr.Close()

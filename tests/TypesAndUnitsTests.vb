@@ -31,9 +31,10 @@ Public Class TypesAndUnitsTests
     Public Sub BrowsingLoadsASecondIni()
         Dim screen As Form = TypesScreen()
         Dim second As String = Utility.DefaultPath & "second.ini"
-        File.WriteAllLines(second, {"[IncidentCardConfiguration]", "CallType1Code=3030", "CallType1Priority=3", "CallType1Description=Theft", "Unit1Name=Car 9"})
+        File.WriteAllLines(second, {"[IncidentCardConfiguration]", "CallType1Code=3030", "CallType1Priority=3", "CallType1Description=Theft",
+                                    "CallType2Code=4040", "CallType2Priority=4", "Unit1Name=Car 9"})
         ClickChoosing(screen, "browseButton", second)
-        AssertGrids(screen, {"3030|3|Theft"}, {"Car 9"})
+        AssertGrids(screen, {"3030|3|Theft", "4040|4|"}, {"Car 9"})
     End Sub
 
     <Fact>
