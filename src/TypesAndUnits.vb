@@ -51,6 +51,8 @@ Public Class TypesAndUnits
 
 
     Private Sub saveButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles saveButton.Click
+        Dim Writer As StreamWriter = Nothing
+        Dim Reader As StreamReader = Nothing
         Try
             If _Ds Is Nothing Then
                 MessageBox.Show("The data has not been retrieved from the initial file.")
@@ -106,8 +108,6 @@ Public Class TypesAndUnits
             ' Order matters. The backup is made first and then read as the source, so the original
             ' can be deleted and recreated. If copying fails, the original is untouched.
             File.Copy(txtIniFile.Text, BackupFile, True)
-            Dim Writer As StreamWriter
-            Dim Reader As StreamReader
             Reader = File.OpenText(BackupFile)
             If File.Exists(txtIniFile.Text) Then
                 File.Delete(txtIniFile.Text)
@@ -124,6 +124,10 @@ Public Class TypesAndUnits
             Cursor = Cursors.Default
             MessageBox.Show("The data has been saved.")
         Catch ex As Exception
+            ' The files are closed so that a later Save can delete and recreate the ini file.
+            If Reader IsNot Nothing Then Reader.Close()
+            If Writer IsNot Nothing Then Writer.Close()
+            Cursor = Cursors.Default
             HandleError(ex, EGO, "saveButton_Click")
         End Try
     End Sub
@@ -223,6 +227,8 @@ Public Class TypesAndUnits
 
         Catch ex As Exception
             HandleError(ex, EGO, "WriteData")
+            ' Save must not report success for a file that was not fully written.
+            Throw
         End Try
 
     End Sub
@@ -257,6 +263,8 @@ Public Class TypesAndUnits
 
         Catch ex As Exception
             HandleError(ex, EGO, "WriteCallTypes")
+            ' Save must not report success for a file that was not fully written.
+            Throw
         End Try
 
     End Sub
@@ -283,6 +291,8 @@ Public Class TypesAndUnits
 
         Catch ex As Exception
             HandleError(ex, EGO, "WriteUnits")
+            ' Save must not report success for a file that was not fully written.
+            Throw
         End Try
 
     End Sub
