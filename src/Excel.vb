@@ -203,17 +203,15 @@ Public Class Excel
             dlg.CheckFileExists = False
             dlg.AddExtension = True
             dlg.CheckPathExists = False
-            dlg.DefaultExt = "*.xls"
+            dlg.DefaultExt = "xls"
             dlg.FileName = ""
             dlg.Filter = "Excel files (*.xls)|*.XLS|" & "All files (*.*)|*.*"
 
-            ' Display the OpenFileDialog by calling ShowDialog method.
-            dlg.ShowDialog()
+            ' Display the OpenFileDialog by calling ShowDialog method. Cancel leaves the box as it was.
+            If dlg.ShowDialog() = Windows.Forms.DialogResult.Cancel Then Exit Sub
 
             ' Now set the text.
             txtExcel.Text = dlg.FileName
-            ' ShowDialog's result is not checked. After Cancel, FileName keeps the empty value set
-            ' above, so the box is cleared and the buttons follow from that.
             If File.Exists(txtDatabase.Text.Trim) Then
                 exportButton.Enabled = True
                 ExcelTemplateButton.Enabled = True
@@ -240,13 +238,11 @@ Public Class Excel
             dlg.FileName = ""
             dlg.Filter = "Access files (*.mdb)|*.MDB|" & "All files (*.*)|*.*"
 
-            ' Display the OpenFileDialog by calling ShowDialog method.
-            dlg.ShowDialog()
+            ' Display the OpenFileDialog by calling ShowDialog method. Cancel leaves the box as it was.
+            If dlg.ShowDialog() = Windows.Forms.DialogResult.Cancel Then Exit Sub
 
             ' Now set the text.
             txtDatabase.Text = dlg.FileName
-            ' ShowDialog's result is not checked. After Cancel, FileName stays empty and both
-            ' buttons are disabled.
             If File.Exists(txtDatabase.Text.Trim) Then
                 ExcelTemplateButton.Enabled = True
                 If File.Exists(txtExcel.Text.Trim) Then

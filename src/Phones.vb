@@ -37,7 +37,7 @@ Public Class Phones
                 If newPhone <> OrigPhone Then
                     For i As Integer = 0 To grd.Rows.Count - 1
                         If i <> e.RowIndex Then
-                            If grd.Rows(i).Cells(e.ColumnIndex).Value = newPhone Then
+                            If grd.Rows(i).Cells(e.ColumnIndex).FormattedValue = newPhone Then
                                 msg = "Phone number " & newPhone & " is already used in row " & (i + 1).ToString
                                 MessageBox.Show(msg)
                                 ' The duplicate is replaced by the phone number the cell held when
@@ -164,14 +164,15 @@ Public Class Phones
                     grd.Columns("PhoneClass").Width = 75
                     grd.Columns("Latitude").Width = 75
                     grd.Columns("Longitude").Width = 75
+                    grd.Columns("AliNo").Visible = False
 
                 Else
                     MessageBox.Show("There is either no table or more than one table.")
                 End If
-                grd.Columns("AliNo").Visible = False
             End If
             FormIsLoading = False
         Catch exp As Exception
+            FormIsLoading = False
             HandleError(exp, EGO, "GetTheData")
         End Try
     End Sub
@@ -205,13 +206,12 @@ Public Class Phones
         Try
             Dim fileSpec As String = ""
             dlg.FileName = "Ali.mdb"
-            dlg.DefaultExt = "*.mdb"
+            dlg.DefaultExt = "mdb"
             dlg.InitialDirectory = DefaultPath
             dlg.CheckFileExists = True
             dlg.Filter = "Access files (*.mdb)|*.MDB|All files (*.*)|*.*"
-            ' On cancel, FileName keeps the preset name, so the File.Exists check decides whether
-            ' anything loads.
-            dlg.ShowDialog()
+            ' On cancel, FileName keeps the preset name, which must not be loaded.
+            If dlg.ShowDialog() = Windows.Forms.DialogResult.Cancel Then Exit Sub
             fileSpec = dlg.FileName
             If System.IO.File.Exists(fileSpec) Then
                 txtDatabase.Text = fileSpec

@@ -306,9 +306,8 @@ Public Class TypesAndUnits
             dlg.CheckFileExists = True
             dlg.FileName = "911trainer.ini"
             dlg.InitialDirectory = DefaultPath
-            ' The dialog result is not checked. On cancel, FileName keeps its preset value, and
-            ' the existence check alone decides whether data is reloaded.
-            dlg.ShowDialog()
+            ' On cancel, FileName keeps its preset value, so the loaded file and path are kept.
+            If dlg.ShowDialog() = Windows.Forms.DialogResult.Cancel Then Exit Sub
             txtIniFile.Text = dlg.FileName
             If File.Exists(txtIniFile.Text.Trim) Then
                 GetData(txtIniFile.Text)
