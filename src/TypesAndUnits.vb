@@ -137,10 +137,9 @@ Public Class TypesAndUnits
             Dim IsBackupFile As Boolean = False
             ' Matching is case-insensitive on "backup" among .ini files in the ini file's folder.
             Dim Files = From file In Directory.EnumerateFiles(PathName, "*.ini") _
-                        Where file.ToString.ToLower.Contains("backup")
+                        Where file.ToLower.Contains("backup")
 
             Dim AFile As String
-            Dim DateString As String
             Dim CreateDate As DateTime
             Dim Position As Integer
             For Each FileSpec As String In Files

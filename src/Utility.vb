@@ -90,9 +90,6 @@ Public Class Utility
     ''' shown.
     ''' </summary>
     Public Shared Function PutExcelData(ByRef dt As DataTable, ExcelFileSpec As String) As Boolean
-        Dim rv As Boolean
-        rv = False
-
         Dim str As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source={0};Extended Properties=""Excel 8.0;HDR=YES;"""
         str = String.Format(str, ExcelFileSpec)
 
@@ -119,7 +116,7 @@ Public Class Utility
 
             olecn.Open()
             Dim olecom As New OleDbCommand("CREATE TABLE ALItable " & s, olecn)
-            Dim i As Integer = olecom.ExecuteNonQuery()
+            olecom.ExecuteNonQuery()
             Dim row As DataRow
             For Each row In dt.Rows
                 olecom.CommandText = "INSERT INTO ALItable VALUES ("
@@ -143,8 +140,7 @@ Public Class Utility
 
             olecn.Close()
 
-            rv = True
-            Return rv
+            Return True
 
         Catch ex As Exception
             HandleError(ex, EGO, "PutExcelData")
@@ -159,9 +155,6 @@ Public Class Utility
     ''' with i from 0 to 10.
     ''' </summary>
     Public Shared Function CreateExcelTemplate(ByRef dt As DataTable, ExcelFileSpec As String) As Boolean
-        Dim rv As Boolean
-        rv = False
-
         Dim str As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source={0};Extended Properties=""Excel 8.0;HDR=YES;"""
         str = String.Format(str, ExcelFileSpec)
 
@@ -184,9 +177,9 @@ Public Class Utility
 
             olecn.Open()
             Dim olecom As New OleDbCommand("CREATE TABLE ALItable " & s, olecn)
-            Dim i As Integer = olecom.ExecuteNonQuery()
+            olecom.ExecuteNonQuery()
 
-            For i = 0 To 10
+            For i As Integer = 0 To 10
                 olecom.CommandText = "INSERT INTO ALItable VALUES ("
                 For Each dc In dt.Columns
                     If dc.DataType.ToString = "System.Int32" Then
@@ -204,8 +197,7 @@ Public Class Utility
 
             olecn.Close()
 
-            rv = True
-            Return rv
+            Return True
 
         Catch ex As Exception
             HandleError(ex, EGO, "CreateExcelTemplate")
@@ -220,9 +212,6 @@ Public Class Utility
     ''' columns. The UnitName sheet is fixed at one column no matter what DS holds.
     ''' </summary>
     Public Shared Function CreateTypesAndUnitsTemplate(ByRef DS As DataSet, ExcelFileSpec As String) As Boolean
-        Dim rv As Boolean
-        rv = False
-
         Dim str As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source={0};Extended Properties=""Excel 8.0;HDR=YES;"""
         str = String.Format(str, ExcelFileSpec)
 
@@ -246,7 +235,7 @@ Public Class Utility
 
             olecn.Open()
             Dim olecom As New OleDbCommand("CREATE TABLE CallType " & s, olecn)
-            Dim i As Integer = olecom.ExecuteNonQuery()
+            olecom.ExecuteNonQuery()
 
             olecom.CommandText = "INSERT INTO CallType VALUES (1010, 0, 'Call type one description.')"
             olecom.ExecuteNonQuery()
@@ -255,8 +244,8 @@ Public Class Utility
             olecom.ExecuteNonQuery()
 
             olecom.CommandText = "CREATE TABLE UnitName (UnitName varchar(255))"
-            i = olecom.ExecuteNonQuery()
-            For i = 1 To 4
+            olecom.ExecuteNonQuery()
+            For i As Integer = 1 To 4
                 ' Gives the rows "Unit name 1" to "Unit name 4".
                 olecom.CommandText = "INSERT INTO UnitName VALUES ('Unit name " & i.ToString & "')"
                 olecom.ExecuteNonQuery()
@@ -264,8 +253,7 @@ Public Class Utility
 
             olecn.Close()
 
-            rv = True
-            Return rv
+            Return True
 
         Catch ex As Exception
             HandleError(ex, EGO, "CreateExcelTemplate")
@@ -307,7 +295,7 @@ Public Class Utility
 
             olecn.Open()
             Dim olecom As New OleDbCommand("CREATE TABLE CallType " & s, olecn)
-            Dim i As Integer = olecom.ExecuteNonQuery()
+            olecom.ExecuteNonQuery()
             Dim row As DataRow
             For Each row In dt.Rows
                 olecom.CommandText = "INSERT INTO CallType VALUES ("
@@ -338,7 +326,7 @@ Public Class Utility
 
             ' A fresh command for the second table on the same open connection.
             olecom = New OleDbCommand("CREATE TABLE UnitName " & s, olecn)
-            i = olecom.ExecuteNonQuery()
+            olecom.ExecuteNonQuery()
 
             For Each row In dt.Rows
                 olecom.CommandText = "INSERT INTO UnitName VALUES ("
@@ -685,7 +673,6 @@ Public Class Utility
         Try
 
             Dim dtChanges As DataTable
-            Dim alteredRows As Integer
             Dim dr As DataRow
 
             ' Look for any changes in the data.
@@ -747,7 +734,7 @@ Public Class Utility
                         cm.Parameters.AddWithValue("?", dr("PhoneClass").ToString)
                         cm.Parameters.AddWithValue("?", dr("Latitude").ToString)
                         cm.Parameters.AddWithValue("?", dr("Longitude").ToString)
-                        alteredRows = cm.ExecuteNonQuery()
+                        cm.ExecuteNonQuery()
                     Case DataRowState.Deleted
                         ' The RejectChanges method will bring the deleted row 
                         ' back into scope. This enables us to access the data 
@@ -755,7 +742,7 @@ Public Class Utility
                         dr.RejectChanges()
                         cm.CommandText = sqlDelete
                         cm.Parameters.AddWithValue("?", dr("AliNo"))
-                        alteredRows = cm.ExecuteNonQuery()
+                        cm.ExecuteNonQuery()
                     Case DataRowState.Modified
                         cm.CommandText = sqlUpdate
                         cm.Parameters.AddWithValue("?", dr("PhoneNo").ToString)
@@ -768,7 +755,7 @@ Public Class Utility
                         ' AliNo goes last because it fills the WHERE placeholder. OLE DB binds "?"
                         ' by position, not by name.
                         cm.Parameters.AddWithValue("?", dr("AliNo"))
-                        alteredRows = cm.ExecuteNonQuery()
+                        cm.ExecuteNonQuery()
                 End Select
             Next
 
