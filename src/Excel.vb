@@ -9,7 +9,7 @@ Public Class Excel
     ''' <summary>
     ''' This value is passed to HandleError by every handler on this form.
     ''' </summary>
-    Private Const EGO As String = "Exel" & "."
+    Private Const EGO As String = "Exel."
 
     ''' <summary>
     ''' Replace mode deletes every row first. Append mode adds only phones not already in the table
